@@ -58,6 +58,22 @@ Public Class Processes
     Dim LastCheckedHwndAttempted As String
 
     ''' <summary>
+    ''' Makes the lists, hooks window creation and destruction, and starts the background worker.
+    ''' </summary>
+    Public Sub New()
+        ProcessList = New SortedList
+        ProcessNames = New ArrayList
+        ProcessTitles = New ArrayList
+        ProcessListAll = New Hashtable
+        ProcessNamesAll = New ArrayList
+        ProcessTitlesAll = New ArrayList
+        ObjectCreated = New SystemEvent(SystemEvent.EVENT_OBJECT_CREATE)
+        ObjectDestroyed = New SystemEvent(SystemEvent.EVENT_OBJECT_DESTROY)
+        bwCheckProcesses = New BackgroundWorker With {.WorkerSupportsCancellation = True}
+        bwCheckProcesses.RunWorkerAsync()
+    End Sub
+
+    ''' <summary>
     ''' A transient process has closed or opened, and the processlist should begin polling to detect process changes until everything settles.
     ''' </summary>
     Public Sub OnObjectCreated(ByVal hWinEventHook As IntPtr, ByVal eventType As UInteger, ByVal hwnd As IntPtr, ByVal idObject As Integer, ByVal idChild As Integer, ByVal dwEventThread As UInteger, ByVal dwmsEventTime As UInteger) Handles ObjectCreated.SystemEvent
@@ -120,7 +136,7 @@ Public Class Processes
                     ProcessNamesAll.Add(processname)
                 End If
                 ProcessNamesAll.Sort()
-                Dim Title As String = allProcesses(i).MainWindowTitle.Trim
+                Dim Title As String = Trim(allProcesses(i).MainWindowTitle)
                 If Title IsNot Nothing AndAlso Title.Length > 0 AndAlso Not ProcessTitlesAll.Contains(Title) Then
                     ProcessTitlesAll.Add(Title)
                 End If
