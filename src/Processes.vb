@@ -77,9 +77,9 @@ Public Class Processes
     ''' A transient process has closed or opened, and the processlist should begin polling to detect process changes until everything settles.
     ''' </summary>
     Public Sub OnObjectCreated(ByVal hWinEventHook As IntPtr, ByVal eventType As UInteger, ByVal hwnd As IntPtr, ByVal idObject As Integer, ByVal idChild As Integer, ByVal dwEventThread As UInteger, ByVal dwmsEventTime As UInteger) Handles ObjectCreated.SystemEvent
-        ' Only creations with a nonzero idChild lead to a check. The handle becomes 16 hex digits,
-        ' for example 0x1A2B gives "0000000000001A2B".
-        If idChild <> 0 Then CheckProcesses(hwnd.ToString("X16"))
+        ' Only the creation of a window itself, whose idChild is zero, leads to a check. The handle
+        ' becomes 16 hex digits, for example 0x1A2B gives "0000000000001A2B".
+        If idChild = 0 Then CheckProcesses(hwnd.ToString("X16"))
     End Sub
 
     ''' <summary>
@@ -109,9 +109,9 @@ Public Class Processes
         ' interval.
         LastChecked = Microsoft.VisualBasic.Now
         LastCheckDenied = False
-        ' A scan runs only when the handle recorded by the latest dropped call differs from the
-        ' handle last scanned. After a scan both are set equal.
-        If LastCheckedHwndAttempted = LastCheckedHwnd Then Exit Sub
+        ' A scan is skipped only when this handle is the one last scanned and no call with another
+        ' handle was dropped since. After a scan both are set equal.
+        If Hwnd = LastCheckedHwnd AndAlso LastCheckedHwndAttempted = LastCheckedHwnd Then Exit Sub
         LastCheckedHwnd = Hwnd
         LastCheckedHwndAttempted = Hwnd
 

@@ -4,15 +4,10 @@ Imports Xunit
 Public Class ProcessesTests
 
     ''' <summary>
-    ''' Signals a window creation as the hook does. Calls within the 5-second interval are dropped,
-    ''' so a scan needs a dropped call with a new handle and then one after the interval.
+    ''' Signals a top-level window creation as the hook does, with a zero child id.
     ''' </summary>
     Private Shared Sub Scan(ByVal watcher As Processes, ByVal hwnd As Integer)
-        For i As Integer = 1 To 2
-            watcher.OnObjectCreated(IntPtr.Zero, SystemEvent.EVENT_OBJECT_CREATE, New IntPtr(hwnd), 0, 1, 0, 0)
-        Next
-        Thread.Sleep(5100)
-        watcher.OnObjectCreated(IntPtr.Zero, SystemEvent.EVENT_OBJECT_CREATE, New IntPtr(hwnd), 0, 1, 0, 0)
+        watcher.OnObjectCreated(IntPtr.Zero, SystemEvent.EVENT_OBJECT_CREATE, New IntPtr(hwnd), 0, 0, 0, 0)
     End Sub
 
     <Fact>
@@ -36,6 +31,8 @@ Public Class ProcessesTests
         Assert.Contains(current.ProcessName, names)
 
         watcher.RemoveProcessName(current.ProcessName)
+        ' Calls within the 5-second interval are dropped.
+        Thread.Sleep(5100)
         Scan(watcher, 2)
         Assert.Equal({current.Id}, closed)
         Assert.Equal(0, watcher.length)
