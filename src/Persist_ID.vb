@@ -113,6 +113,8 @@ Public Class Persist
 
             If Not SerializeAnObjectTraditional(thisObject, xmlOfAnObject) Then
                 'When a traditional object fails to serialize, it needs to be included in the checklist above, otherwise it needs to be explained here!
+                'Nothing tells Save to keep the file that is there.
+                Return Nothing
             End If
         End If
 
@@ -153,8 +155,8 @@ Public Class Persist
                 With CType(thisObject, Windows.Forms.ListBox)
                     Dim tempString() As String = Split(xmlOfAnObject, vbCrLf)
                     For i As Integer = 0 To tempString.Length - 1
-                        ' Items already present are not added again.
-                        If Not .Items.Contains(tempString(i)) Then .Items.Add(tempString(i))
+                        ' Empty lines and items already present are not added.
+                        If tempString(i).Length > 0 AndAlso Not .Items.Contains(tempString(i)) Then .Items.Add(tempString(i))
                     Next
                 End With
 
@@ -169,8 +171,8 @@ Public Class Persist
     End Sub
 
     Private Shared Function LoadBufferFromFile(ByVal filename As String) As Byte()
-        ' A missing or unreadable file yields one zero byte, not an empty array.
-        Dim buffer(0) As Byte
+        ' A missing or unreadable file yields an empty array.
+        Dim buffer(-1) As Byte
         Try
             If File.Exists(filename) Then
                 Dim tempBuffer() As Byte
@@ -214,7 +216,8 @@ Public Class Persist
         SaveToFile(filename, Encoding.ASCII.GetBytes(content))
     End Sub
     Public Shared Sub Save(ByVal filename As String, ByRef thisObject As Object)
-        SaveToFile(m_path & filename & ".ini", SerializeAnObject(thisObject))
+        Dim xmlOfAnObject As String = SerializeAnObject(thisObject)
+        If xmlOfAnObject IsNot Nothing Then SaveToFile(m_path & filename & ".ini", xmlOfAnObject)
     End Sub
 End Class
 

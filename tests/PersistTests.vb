@@ -41,10 +41,17 @@ Public Class PersistTests
     End Sub
 
     <Fact>
-    Public Sub MissingFileLeavesObjectAsItWas()
+    Public Sub MissingOrEmptyFileLeavesObjectAsItWas()
         Dim kept As Object = New List(Of String) From {"kept"}
         Persist.Load("TestMissing", kept)
         Assert.Equal({"kept"}, kept)
+
+        Dim list As New ListBox
+        Persist.Load("TestMissing", list)
+        Assert.Empty(list.Items)
+        Persist.Save("TestEmpty", list)
+        Persist.Load("TestEmpty", list)
+        Assert.Empty(list.Items)
     End Sub
 
 End Class
