@@ -122,25 +122,29 @@ Public Class Processes
             ' cleared here, so entries of exited processes stay and the change events reflect
             ' additions only.
             ProcessListAll.Clear()
-            ' The whole loop shares one Try. A process that exits mid-scan and throws stops the
-            ' rest of the enumeration.
+            ' Each process has a Try of its own, so one that exits mid-scan and throws is skipped
+            ' and the rest of the enumeration goes on.
             Dim allProcesses() As Process = System.Diagnostics.Process.GetProcesses
             For i As Integer = 0 To allProcesses.Length - 1
-                ' Processes without a main window have a zero handle. The Contains test avoids the
-                ' exception Hashtable.Add throws on a duplicate key.
-                If allProcesses(i).MainWindowHandle <> IntPtr.Zero AndAlso Not ProcessListAll.Contains(allProcesses(i).MainWindowHandle) Then
-                    ProcessListAll.Add(allProcesses(i).MainWindowHandle, Nothing)
-                End If
-                Dim processname As String = allProcesses(i).ProcessName.Trim
-                If processname IsNot Nothing AndAlso processname.Length > 0 AndAlso Not ProcessNamesAll.Contains(processname) Then
-                    ProcessNamesAll.Add(processname)
-                End If
-                ProcessNamesAll.Sort()
-                Dim Title As String = Trim(allProcesses(i).MainWindowTitle)
-                If Title IsNot Nothing AndAlso Title.Length > 0 AndAlso Not ProcessTitlesAll.Contains(Title) Then
-                    ProcessTitlesAll.Add(Title)
-                End If
-                ProcessTitlesAll.Sort()
+                Try
+                    ' Processes without a main window have a zero handle. The Contains test avoids the
+                    ' exception Hashtable.Add throws on a duplicate key.
+                    If allProcesses(i).MainWindowHandle <> IntPtr.Zero AndAlso Not ProcessListAll.Contains(allProcesses(i).MainWindowHandle) Then
+                        ProcessListAll.Add(allProcesses(i).MainWindowHandle, Nothing)
+                    End If
+                    Dim processname As String = allProcesses(i).ProcessName.Trim
+                    If processname IsNot Nothing AndAlso processname.Length > 0 AndAlso Not ProcessNamesAll.Contains(processname) Then
+                        ProcessNamesAll.Add(processname)
+                    End If
+                    ProcessNamesAll.Sort()
+                    Dim Title As String = Trim(allProcesses(i).MainWindowTitle)
+                    If Title IsNot Nothing AndAlso Title.Length > 0 AndAlso Not ProcessTitlesAll.Contains(Title) Then
+                        ProcessTitlesAll.Add(Title)
+                    End If
+                    ProcessTitlesAll.Sort()
+                Catch ex As Exception
+                    Debug.WriteLine(ex.ToString)
+                End Try
             Next
         Catch ex As Exception
             Debug.WriteLine(ex.ToString)
@@ -155,10 +159,15 @@ Public Class Processes
                 ArrayOfProcesslist(i) = System.Diagnostics.Process.GetProcessesByName(processname)
                 For x As Integer = 0 To ArrayOfProcesslist(i).Length - 1
                     ' Both rules apply: the name must match and the untrimmed MainWindowTitle must
-                    ' equal a watched title exactly.
-                    If ProcessTitles.Contains(ArrayOfProcesslist(i)(x).MainWindowTitle) Then
-                        ListOfProcessList.Add(ArrayOfProcesslist(i)(x).Id, ArrayOfProcesslist(i)(x))
-                    End If
+                    ' equal a watched title exactly. A process found again under a name that differs
+                    ' only in case is added once, and one that exits mid-scan and throws is skipped.
+                    Try
+                        If ProcessTitles.Contains(ArrayOfProcesslist(i)(x).MainWindowTitle) AndAlso Not ListOfProcessList.ContainsKey(ArrayOfProcesslist(i)(x).Id) Then
+                            ListOfProcessList.Add(ArrayOfProcesslist(i)(x).Id, ArrayOfProcesslist(i)(x))
+                        End If
+                    Catch ex As Exception
+                        Debug.WriteLine(ex.ToString)
+                    End Try
                 Next
             Next
 
