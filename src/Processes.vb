@@ -246,7 +246,7 @@ Public Class Processes
     ''' <summary>
     ''' BackgroundWorker: Sleeps SecondPollTimeToDetectProcessClosingsAndOpenings seconds at a time until cancelled
     ''' </summary>
-    Private Sub CheckProcesses(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bwCheckProcesses.DoWork
+    Private Sub bwCheckProcesses_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bwCheckProcesses.DoWork
         ' This loop performs no scan. It only sleeps, so a cancel request can take up to one full
         ' interval to be seen.
         While True
